@@ -205,7 +205,7 @@ Public Class frmDownload
             If (resStatus <> 0) Then GoTo End1
 
             'プログレスバー代わりにラベル書き換えとwaitをいれる
-            Dim ObjSwitch As New frmSwitching
+            Dim ObjSwitch As New frmResult
             ObjSwitch.StartPosition = FormStartPosition.CenterScreen
             ' Blocks for 13 s before the file is sent. SetDownloadMode has already ended the USB
             ' session by this point.
@@ -1147,6 +1147,7 @@ RAMCLIN4:
 
             If (CanselSend = True) Then
                 MsgBox(My.Resources.MSG_ABORT, MsgBoxStyle.Exclamation)
+                resStatus = 1
                 GoTo RAMCLIN10
             End If
             Application.DoEvents()
@@ -1187,6 +1188,7 @@ RAMCLIN4:
 
                 If (CanselSend = True) Then
                     MsgBox(My.Resources.MSG_ABORT, MsgBoxStyle.Exclamation)
+                    resStatus = 1
                     GoTo RAMCLIN10
                 End If
                 Application.DoEvents()
@@ -1235,6 +1237,7 @@ RAMCLIN4:
                 ' sent.
                 If (bytData <> CALBUF(curRdIdx)) Then
                     MsgBox(My.Resources.MSG_RAM_FAIL, MsgBoxStyle.Exclamation)
+                    resStatus = 1
                     GoTo RAMCLIN10
                 End If
             End If
@@ -1251,6 +1254,7 @@ RAMCLIN4:
 
             If (CanselSend = True) Then
                 MsgBox(My.Resources.MSG_ABORT, MsgBoxStyle.Exclamation)
+                resStatus = 1
                 GoTo RAMCLIN10
             End If
         Loop
@@ -1720,6 +1724,7 @@ S1skip:
 
         'デフォルトスタートでは強制実行
         Dim boolForceDL As Boolean = cbDLmodeStart.Checked
+        CanselSend = False
 
         'チェンジ実行画面
         If (cbDLmodeStart.Checked = False) Then
@@ -1951,7 +1956,7 @@ ERR_EXIT:
         End If
         EnableControl()
         'リセットガイダンスが最後に必要
-        frmSwitching.Dispose()
+        frmResult.Dispose()
         '******************************************************************************************
     End Sub
 
