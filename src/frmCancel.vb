@@ -11,15 +11,20 @@ Public Class frmCancel
 
     Public Event CanselClicked(ByVal sender As frmCancel, ByVal e As EventArgs)
 
+    Private intCount As Integer                     '進捗 (バーの再描画は1%ごと)
+
     'バーを開始位置に戻す
     Public Sub SetMaxMin(ByVal intFrom As Integer, ByVal intEnd As Integer)
         ProgressBar1.Minimum = intFrom
         ProgressBar1.Maximum = intEnd
         ProgressBar1.Value = intFrom
+        intCount = intFrom
     End Sub
 
     Public Sub ProgressInc(ByVal intStep As Integer)
-        ProgressBar1.Value = Math.Min(ProgressBar1.Value + intStep, ProgressBar1.Maximum)
+        intCount = Math.Min(intCount + intStep, ProgressBar1.Maximum)
+        If (intCount - ProgressBar1.Value) * 100 >= ProgressBar1.Maximum - ProgressBar1.Minimum OrElse
+           intCount = ProgressBar1.Maximum Then ProgressBar1.Value = intCount
     End Sub
 
     Public Sub SetCancelButton(ByVal blnShow As Boolean)
