@@ -158,7 +158,6 @@ Module MyUsb
     End Function
 
     Private Sub Execute(ByVal strCmd As String, ByVal strArg() As String)
-        Dim strField() As String = Idn.Split(","c)
         Select Case True
             Case strCmd = "*IDN?"
                 quReply.Enqueue(Idn)
@@ -167,6 +166,7 @@ Module MyUsb
             Case strCmd = "ERR?"
                 quReply.Enqueue(If(LanguageIsADC, "+000,""No error""", "0,""No error"""))
             Case strCmd = "!DB1" OrElse strCmd = "!DB0"
+                Dim strField() As String = Idn.Split(","c)
                 Dim sha1obj As New System.Security.Cryptography.SHA1CryptoServiceProvider
                 Dim strHash As String = BitConverter.ToString(sha1obj.ComputeHash(
                     System.Text.Encoding.ASCII.GetBytes(strField(1) & strField(2)))).Replace("-", "")
