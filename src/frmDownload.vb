@@ -697,6 +697,7 @@ DL_ENd:
             usbSendResult = MyUsb.sendRequest(1, resID, StateOfReceiver)
             If (usbSendResult <> 1) Then
                 If (StateOfReceiver = &H1) Then
+                    resStatus = 0
                     Exit Do
                 End If
                 resStatus = 1
@@ -1037,7 +1038,8 @@ RAMCLIN4:
 
         '7482　基板チェンジモード遷移コマンド発行             '旧リビジョン
         '旧リビジョン A,B
-        If (SetDebugdMode(infDL) <> 0) Then GoTo RAMCLIN10
+        resStatus = SetDebugdMode(infDL)
+        If (resStatus <> 0) Then GoTo RAMCLIN10
 
         '読み取り開始インデックス
 
@@ -1338,7 +1340,8 @@ RLYCLIN4:
         Application.DoEvents()
 
 RLYCLIN5:
-        If (SetDebugdMode(infDL) <> 0) Then GoTo RLYCLIN99
+        resStatus = SetDebugdMode(infDL)
+        If (resStatus <> 0) Then GoTo RLYCLIN99
         '**************************************************************************************
 RLYCLIN6:
 
@@ -1425,7 +1428,8 @@ RLYCLIN100:
         MyLeftMsg(My.Resources.MSG_WRITING_RELAY_CNT)
         Application.DoEvents()
 
-        If (SetDebugdMode(infDL) <> 0) Then GoTo RLYSAVE99
+        resStatus = SetDebugdMode(infDL)
+        If (resStatus <> 0) Then GoTo RLYSAVE99
 
         If (infDL.blnOnline = False) Then
             resStatus = MyUsb.USBstart(False, 3)
@@ -1514,7 +1518,8 @@ RLYSAVE100:
 
 
         'リビジョン移送コマンド発行
-        If (SetDebugdMode(infDL) <> 0) Then GoTo ALLINIT99
+        resStatus = SetDebugdMode(infDL)
+        If (resStatus <> 0) Then GoTo ALLINIT99
 
         If (infDL.blnOnline = False) Then
             resStatus = MyUsb.USBstart(False, 3)
@@ -1637,7 +1642,8 @@ ALLINIT100:
         Application.DoEvents()
 
         'DMM専用　パラメータ抽出コマンドフェーズに移行
-        If (SetDebugdMode(infDL) <> 0) Then GoTo S1end
+        resStatus = SetDebugdMode(infDL)
+        If (resStatus <> 0) Then GoTo S1end
 
         '接続
         If (infDL.blnOnline = False) Then
@@ -1910,9 +1916,12 @@ SKP_BRK01:
                 GuideIF = New GuideIFchg_Form                           '読み込み済みなら違うバージョンでしか来ない
                 GuideIF.StartPosition = FormStartPosition.CenterScreen  '表示位置はスクリーンの中央
                 ' For 7481 revision A or B the guide dialog repeats until the target opens over
-                ' USB. The dialog result is not checked, so only a successful open ends the loop.
+                ' USB, or ends the run as failed when it is closed without OK.
                 Do
-                    GuideIF.ShowDialog()
+                    If (GuideIF.ShowDialog() = DialogResult.Cancel) Then
+                        resStatus = 1
+                        GoTo ERR_EXIT
+                    End If
                     If (CheckInterfaceIsUSB() = 0) Then
                         Exit Do
                     End If

@@ -7,7 +7,7 @@
 '   DMM8_LANG       command language, ADC or SCPI (ADC)
 '   DMM8_DLMODE     1: waiting in download mode, as left by a failed update (0)
 '   DMM8_TRACE      1: print each command line and each change of mode or revision (0)
-' Tests set the same state with SetInstrument.
+' Tests set the same state with SetInstrument, and faults with the three fields below it.
 '*******************************************************************************************
 Module MyUsb
 
@@ -23,12 +23,16 @@ Module MyUsb
     Friend Trace As Boolean
     Friend CalMemory() As Byte
     Friend RelayCount() As Long
+    Friend RequestsNotReady As Integer              'sendRequest が受信準備中と答える回数
+    Friend StuckCalByte As Integer                  '書込みが効かない校正メモリの位置 (-1:なし)
+    Friend DebugModeFailsAt As Integer              '何回目の !DB1 の送信が失敗するか (0:なし)
 
     Private blnSetUp As Boolean
     Private blnSession(1) As Boolean                'セッション開始済み (0:通常 1:ダウンロード)
     Private lstOpen As New List(Of Integer)
     Private quReply As New Queue(Of String)
     Private strInstalling As String = ""
+    Private intDebugRequests As Integer
 
     Friend Sub SetInstrument(ByVal intCount As Integer, ByVal strIdn As String, ByVal blnADC As Boolean,
                              ByVal blnDownloadMode As Boolean, ByVal blnTrace As Boolean)
@@ -39,6 +43,10 @@ Module MyUsb
         InDownloadMode = blnDownloadMode
         InDebugMode = False
         Trace = blnTrace
+        RequestsNotReady = 0
+        StuckCalByte = -1
+        DebugModeFailsAt = 0
+        intDebugRequests = 0
         ReDim CalMemory(SIZE_CALMEM - 1)
         For i = 0 To SIZE_CALMEM - 1
             CalMemory(i) = CByte((i * 37 + 11) Mod 256)
@@ -127,13 +135,18 @@ Module MyUsb
 
     Public Function sendRequest(ByVal intRequest As Integer, ByVal intHandle As Integer, ByRef bytState As Byte) As Integer
         If Not IsOpen(intHandle) OrElse Not InDownloadMode Then Return 1
-        bytState = 1
+        bytState = If(RequestsNotReady > 0, 0, 1)
+        RequestsNotReady -= 1
         Return 0
     End Function
 
     Public Function USBwrite(ByVal blnDL As Boolean, ByVal intHandle As Integer, ByVal strText As String) As Integer
         If Not IsOpen(intHandle) OrElse (intHandle > 100) <> blnDL Then Return 1
         If blnDL Then Return TakeRecord(strText)
+        If strText.StartsWith("!DB1") Then
+            intDebugRequests += 1
+            If intDebugRequests = DebugModeFailsAt Then Return 1
+        End If
         TraceLine("> " & strText.TrimEnd(ControlChars.Lf))
 
         ' コマンドと引数はカンマ区切り　引数の数はコマンドで決まる
@@ -179,7 +192,8 @@ Module MyUsb
             Case strCmd.StartsWith("!MR?")
                 quReply.Enqueue(CalMemory(CInt(Convert.ToInt64(strCmd.Substring(4), 16) - ADDR_CALMEM)).ToString())
             Case strCmd.StartsWith("!MW")
-                CalMemory(CInt(Convert.ToInt64(strCmd.Substring(3), 16) - ADDR_CALMEM)) = Convert.ToByte(strArg(0), 16)
+                Dim intAddr As Integer = CInt(Convert.ToInt64(strCmd.Substring(3), 16) - ADDR_CALMEM)
+                If intAddr <> StuckCalByte Then CalMemory(intAddr) = Convert.ToByte(strArg(0), 16)
             Case strCmd.StartsWith("RCNT?")
                 quReply.Enqueue(RelayCount(CInt(strCmd.Substring(5)) - 1).ToString())
             Case strCmd.StartsWith("RCNT ")

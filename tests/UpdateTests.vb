@@ -160,4 +160,30 @@ Public Class UpdateTests
         Assert.Equal(Res.MSG_TERMINATED, RunStart(fnGoOn))
         Assert.Equal("TESTER,7481,100001,D04", MyUsb.Idn)
     End Sub
+
+    <Fact>
+    Public Sub ReceiverNotReadyAtTheFirstRequestStillEndsAsADownload()
+        SetUp(1, IDN_B00)
+        MyUsb.RequestsNotReady = 1
+        Assert.Equal(Res.MSG_TERMINATED, RunStart(GoOn()))
+        Assert.Equal({"D04"}, Installed())
+        Assert.Empty(lstMessages)
+    End Sub
+
+    ' Debug-mode switches in order: calibration, relay count read, download mode, relay count write, parameter init.
+    <Theory>
+    <InlineData(-1, 1, "MSG_DLMODE_ERR", "")>
+    <InlineData(-1, 2, "MSG_DLMODE_ERR", "")>
+    <InlineData(-1, 4, "MSG_DLMODE_ERR", "D04")>
+    <InlineData(-1, 5, "MSG_DLMODE_ERR", "D04")>
+    <InlineData(0, 0, "MSG_RAM_FAIL", "")>
+    Public Sub AFailedStepEndsTheRunAsFailed(ByVal intStuckByte As Integer, ByVal intFailingSwitch As Integer,
+                                             ByVal strMessage As String, ByVal strInstalled As String)
+        SetUp(1, IDN_B00)
+        MyUsb.StuckCalByte = intStuckByte
+        MyUsb.DebugModeFailsAt = intFailingSwitch
+        Assert.Equal(Res.MSG_FAILED, RunStart(GoOn()))
+        Assert.Equal(Res.ResourceManager.GetString(strMessage), lstMessages.Single().TrimEnd())
+        Assert.Equal(strInstalled.Split({" "c}, StringSplitOptions.RemoveEmptyEntries), Installed())
+    End Sub
 End Class
