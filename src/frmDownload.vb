@@ -192,6 +192,7 @@ Public Class frmDownload
         intErr = CheckSingleTarget(infDL.intTargID)
         If (intErr <> 0) Then
             MsgBox(My.Resources.MSG_MULTI_TARG, MsgBoxStyle.Information)
+            resStatus = 1
             GoTo End1
         End If
 
