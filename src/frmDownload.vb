@@ -1,12 +1,5 @@
 Imports System.Reflection
 Imports System.IO
-Imports System.Threading
-
-Imports System.Security
-Imports System.Security.Cryptography
-Imports System.Text
-
-Imports System.Runtime.InteropServices
 
 
 ''' <summary>
@@ -176,10 +169,6 @@ Public Class frmDownload
     ''' </summary>
     Private Function ExecDownload(ByVal blnSkipModeChg As Boolean, ByRef infDL As DLINFO, ByVal strFname As String) As Integer
         Dim resStatus As Integer = 0
-        Dim wockTimer As Stopwatch = New Stopwatch
-        Dim TimeOnClick As Long = 0
-        Dim UsbSend As Integer = 0
-        Dim USBstate As Integer = 0
         Dim intErr As Integer = 0
 
         ' An open command session is ended first, because the transfer starts its own session.
@@ -233,7 +222,6 @@ Public Class frmDownload
 
         '****************
     End1:
-        wockTimer.Stop()
         ' USBend(True) pairs with USBstart(True, 3) in SendFile and runs on every exit path.
         MyUsb.USBend(True)
         Return (resStatus)
@@ -278,7 +266,6 @@ Public Class frmDownload
         ' unchanged.
         Dim resStatus As Integer = 0
         Dim strResponse As String = ""
-        Dim intTGid = 0
         Dim resID As Integer = 0
         'チェックコマンドはERR?コマンド
         'ADC版7481　はわからない　7482は返事がないはず
@@ -359,7 +346,6 @@ CheckEnd:           '***********************************************************
         ' target with ID intTargID, 1 by default, opens.
         Dim resStatus As Integer = 0
         Dim resID As Integer = 0
-        Dim strResponse As String = ""
 
         'USBマルチターゲットのテスト
 
@@ -513,7 +499,6 @@ resetEnd:
         ' fields 1 and 2, then "*OPC?" and its reply, then "!FUP", whose reply is not read. The
         ' IDN reply is kept in strOldIDNres.
         Dim resStatus As Integer = 0
-        Dim intRecv As Integer = 0
         Dim resID As Integer = 0
         Dim strResponse As String = ""
 
@@ -849,7 +834,6 @@ Bhen_End:
 
 
         '******************************************************************************************
-CHGIN1:
         If (infDL.blnOnline = False) Then
             resStatus = MyUsb.USBstart(False, 3)
             If (resStatus <> 0) Then
@@ -865,7 +849,6 @@ CHGIN1:
 
 
         '******************************************************************************************
-CHGIN2:
         '基板オープン
         resStatus = MyUsb.USBopen(False, infDL.intTargID, resID)
         If (resStatus <> 0) Then
@@ -879,7 +862,6 @@ CHGIN2:
 
         Threading.Thread.Sleep(&H5)
         '******************************************************************************************
-        CHGIN4:
         If forResult = 0 Then
             '識別番号(模擬ID)問い合わせコマンド（必ず発行）
             forResult = MyUsb.USBwrite(False, resID, "*IDN?" & ControlChars.Lf)
@@ -925,7 +907,6 @@ CHGIN2:
         '******************************************************************************************
         Threading.Thread.Sleep(&H5)
         '******************************************************************************************
-        CHGIN5:
         '待ち部分
         If forResult = 0 Then
             forResult = MyUsb.USBwrite(False, resID, "*OPC?" & ControlChars.Lf)
@@ -977,7 +958,6 @@ CHGOUT1:
         Dim NowAssembly As Assembly = Assembly.GetExecutingAssembly
 
         '************************************************************************************************
-READBIN1IN:
         On Error GoTo READBIN1OUT
 
         FileName = Path.GetFileName(strFname)
@@ -1005,10 +985,8 @@ READBIN1OUT:
         ' touching the device.
         Dim resStatus As Integer = 0
         '************************************************************************************************
-RAMCLIN1:
         Dim resID As Integer
         '************************************************************************************************
-RAMCLIN4:
         'テスト段階最新の格納データ数は　087E　07FE
 
         Dim TgtRngList() As MVRNG          '移送用データリスト
@@ -1034,7 +1012,6 @@ RAMCLIN4:
         Dim bytData As Byte
         Dim strCmd As String, strResponse As String = ""
 
-        Const ADDRHEAD As String = "&H"
         Dim AryRngIdx As Long
 
         '7482　基板チェンジモード遷移コマンド発行             '旧リビジョン
@@ -1293,11 +1270,9 @@ RAMCLIN4:
         '************************************************************************************************
 RAMCLIN10:
         '************************************************************************************************
-RAMCLIN12:
         MyUsb.USBclose(False, resID)
 
         '************************************************************************************************
-RAMCLIN13:
         If (mCancelReceive IsNot Nothing) Then
             mCancelReceive.Dispose()
         End If
@@ -1315,23 +1290,19 @@ RAMCLIN5:
 
         Dim resStatus As Integer = 0
         '************************************************************************************************
-RLYCLIN1:
         Dim resID As Integer
         Dim strCmd As String, strResponse As String = ""
         Dim IntRlyIdx As Long
         '************************************************************************************************
-RLYCLIN2:
         ' The flag and array are reset first, so a failed or skipped read leaves nothing for
         ' WriteRelayCount to restore.
         BlnRelayCntSaved = False        ' 保存フラグはリセット
         ReDim LngSavedRelayCnt(0)      ' 配列指定子を0へ
         '**************************************************************************************
-RLYCLIN3:
         ' Only a product field containing "7481" keeps relay counts; any other product returns 0
         ' at once.
         If (infDL.strProduct.Contains("7481") = False) Then GoTo RLYCLIN100       '7481のみ対応　それ以外はコマンド未対応
         '************************************************************************************************
-RLYCLIN4:
 
         MyLeftMsg("")
         MyRightMsg("")
@@ -1340,11 +1311,9 @@ RLYCLIN4:
         MyLeftMsg(My.Resources.MSG_SAVING_RELAY_CNT)
         Application.DoEvents()
 
-RLYCLIN5:
         resStatus = SetDebugdMode(infDL)
         If (resStatus <> 0) Then GoTo RLYCLIN99
         '**************************************************************************************
-RLYCLIN6:
 
         'リレーカウントはまず数を読み取る
         ReDim LngSavedRelayCnt(CNT_RELAYOLDCNT - 1)    ' 7481に対し指定子は28/29
@@ -1708,20 +1677,8 @@ S1skip:
 
         Dim orgIDN As String = ""
 
-        Dim DoResetAtTheLast As Long = 0                            'ファイルの最後が一旦切断である場合のフラグ
-
-        Dim UsbSend As Integer = 0
-        Dim intErr As Integer = 0
-
-        Dim intIdx As Integer = 0
-
-        'files
-        Dim wockFname As String
-
-
         Dim gtID() As String
         Dim rslt As DialogResult
-        Dim gc As Boolean = True
         Dim FileDataNow As String = ""
 
         Dim GuideIF As GuideIFchg_Form
@@ -1787,7 +1744,6 @@ S1skip:
         '書き換え時　ファイル=ファームウェアに変わって複数回繰り返されることもある
 
         '**************************************************************************************
-STR_DL00:
         'チェックは１回のみで
         '接続ターゲットが２以上なら処理中止
 

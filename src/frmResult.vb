@@ -20,7 +20,6 @@ Public Class frmResult
     End Sub
 
     Sub DoCountDown()
-        Dim myWaitLimit As Integer = 10
         Dim i As Integer
         ResultControls(False)
         Me.Height = 125
