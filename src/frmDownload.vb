@@ -137,19 +137,19 @@ Public Class frmDownload
     'パラメータコピーを確実に行うため　XWR→XBC (NO LOGFNL)
     Dim StrCalSaveCmd() As String =
         {
-            New String("CAL1,*OPC?"),
-            New String("XWR,*OPC?"),
-            New String("CAL0,*OPC?")
+            "CAL1,*OPC?",
+            "XWR,*OPC?",
+            "CAL0,*OPC?"
         }
 
     '旧バージョン補正コマンド
     Dim StrRevD02correct() As String =
         {
-            New String("CAL1,*OPC?"),
-            New String("!XCV4,8,0.99991,*OPC?"),
-            New String("!XCV3,8,0.99997,*OPC?"),
-            New String("XWR,*OPC?"),
-            New String("CAL0,*OPC?")
+            "CAL1,*OPC?",
+            "!XCV4,8,0.99991,*OPC?",
+            "!XCV3,8,0.99997,*OPC?",
+            "XWR,*OPC?",
+            "CAL0,*OPC?"
         }
 
     '****************************************************************************
@@ -304,7 +304,7 @@ Public Class frmDownload
         End If
 
         ' Same 5 ms gap between a command and its read as in the other routines.
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         If (resStatus = 0) Then
             resStatus = MyUsb.USBread(resID, strResponse)
@@ -315,7 +315,7 @@ Public Class frmDownload
                 resStatus = 1
             End If
         End If
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
         'ADC版の応答(はず)
 
         If (resStatus = 0) Then
@@ -408,7 +408,7 @@ CheckEnd:           '***********************************************************
                 End If
             End If
 
-            Threading.Thread.Sleep(&H5)
+            Threading.Thread.Sleep(5)
 
             If (resStatus = 0) Then
                 strIDNres = ""
@@ -419,7 +419,7 @@ CheckEnd:           '***********************************************************
                 End If
             End If
 
-            Threading.Thread.Sleep(&H5)
+            Threading.Thread.Sleep(5)
             If (resStatus = 1) Then infDL.intResult = 1
 
             MyUsb.USBclose(False, resID)
@@ -464,8 +464,6 @@ resetEnd:
     Private Sub MakeSHA1hash(ByVal strKey As String, ByRef strHash As String)
         ' Produces the SHA-1 of the key's ASCII bytes as 40 uppercase hex digits without
         ' separators. Characters outside ASCII become "?" before hashing.
-        Dim str As String
-
         Dim bs As Byte() = System.Text.Encoding.ASCII.GetBytes(strKey)
 
         Dim sha1obj As New System.Security.Cryptography.SHA1CryptoServiceProvider
@@ -473,9 +471,7 @@ resetEnd:
 
         bytHash = sha1obj.ComputeHash(bs)
 
-        str = BitConverter.ToString(bytHash).Replace("-", "")
-
-        strHash = str
+        strHash = BitConverter.ToString(bytHash).Replace("-", "")
     End Sub
 
     ''' <summary>
@@ -522,7 +518,7 @@ resetEnd:
             GoTo DL_ENd
         End If
 
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         'ID Query
         resStatus = MyUsb.USBwrite(False, resID, "*IDN?" & ControlChars.Lf)
@@ -532,7 +528,7 @@ resetEnd:
             GoTo DL_ENd
         End If
 
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         'dummy read
         'returns identifier strings
@@ -567,7 +563,7 @@ resetEnd:
             GoTo DL_ENd
         End If
 
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         'dummy read
         'returns identifier strings
@@ -578,7 +574,7 @@ resetEnd:
             GoTo DL_ENd
         End If
 
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         resStatus = MyUsb.USBread(resID, strResponse)
         If (resStatus <> 0) Then
@@ -587,7 +583,7 @@ resetEnd:
             GoTo DL_ENd
         End If
 
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         '5)FUPコマンド発行
         '他のDB/FUPコマンドは受け付けられない
@@ -782,7 +778,7 @@ SendFile_end:
             GoTo Bhen_End
         End If
 
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         '識別番号問い合わせコマンド（必ず発行）
         resStatus = MyUsb.USBwrite(False, resID, "*IDN?" & ControlChars.Lf)
@@ -794,7 +790,7 @@ SendFile_end:
             GoTo Bhen_End
         End If
 
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         resStatus = MyUsb.USBread(resID, strData)
         If (resStatus <> 0) Then
@@ -860,7 +856,7 @@ Bhen_End:
             GoTo CHGOUT1
         End If
 
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
         '******************************************************************************************
         If forResult = 0 Then
             '識別番号(模擬ID)問い合わせコマンド（必ず発行）
@@ -871,7 +867,7 @@ Bhen_End:
                 End If
                 resStatus = 1
             End If
-            Threading.Thread.Sleep(&H5)
+            Threading.Thread.Sleep(5)
         End If
 
         '模擬ID自動取得
@@ -905,7 +901,7 @@ Bhen_End:
         End If
         'もどす(ダミー）
         '******************************************************************************************
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
         '******************************************************************************************
         '待ち部分
         If forResult = 0 Then
@@ -916,7 +912,7 @@ Bhen_End:
                 End If
                 resStatus = 1
             End If
-            Threading.Thread.Sleep(&H5)
+            Threading.Thread.Sleep(5)
         End If
 
         'モード変更待ち終了
@@ -965,7 +961,7 @@ CHGOUT1:
 
         ' The array is always resized to 6143 bytes, whatever the caller allocated. A resource
         ' shorter than that leaves the tail as zero bytes.
-        ReDim bytRead(&H17FE)                                               '約6k
+        ReDim bytRead(SIZE_CALDTRAM - 1)                                    '約6k
         ' Read is called once, and the count it returns is not checked.
         fromResource.Read(bytRead, 0, bytRead.Length)
 
@@ -1022,7 +1018,7 @@ READBIN1OUT:
         '読み取り開始インデックス
 
         'DBGモード移行問題についてテスト
-        curRdIdx = &H0                                          ''すでモードチェンジ済み
+        curRdIdx = 0                                            ''すでモードチェンジ済み
         'RamInfのカレントポインタリセット
 
         '書込は２を呼んだとき行う SIZE_CALDTRAM
@@ -1053,7 +1049,7 @@ READBIN1OUT:
                 resStatus = 1
                 GoTo RAMCLIN10
             End If
-            Threading.Thread.Sleep(&H64)
+            Threading.Thread.Sleep(WAIT_USB_START)
             infDL.blnOnline = True
         End If
 
@@ -1063,7 +1059,7 @@ READBIN1OUT:
             resStatus = 1
             GoTo RAMCLIN10
         End If
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         '新しく＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊＊
         'ダイアログを呼ぶプログレスバーを応用したもの
@@ -1088,7 +1084,7 @@ READBIN1OUT:
         nowCopySize = SIZE_CALDTRAM
 
         ' 6143 elements (upper bound 6142), one per byte of SIZE_CALDTRAM.
-        Dim curRdDat(6142) As Byte             ' 0x17FFbyteをバッファ
+        Dim curRdDat(SIZE_CALDTRAM - 1) As Byte ' 0x17FFbyteをバッファ
         'データを読み込む
         Do While (nowCopySize <> 0)
             'データ読み込み
@@ -1341,7 +1337,7 @@ RAMCLIN5:
             GoTo RLYCLIN99
         End If
 
-        System.Threading.Thread.Sleep(&H5)
+        System.Threading.Thread.Sleep(5)
 
         For IntRlyIdx = 0 To UBound(LngSavedRelayCnt)
             strCmd = "RCNT?" & Convert.ToString(IntRlyIdx + 1)
@@ -1419,7 +1415,7 @@ RLYCLIN100:
             GoTo RLYSAVE99
         End If
         '接続完了
-        System.Threading.Thread.Sleep(&H5)
+        System.Threading.Thread.Sleep(5)
 
         'リセット後確認のためリレー動作をモニターする
         For IntRlyIdx = 0 To UBound(LngSavedRelayCnt)
@@ -1512,7 +1508,7 @@ RLYSAVE100:
             GoTo ALLINIT99
         End If
         '接続完了
-        Threading.Thread.Sleep(&H5)
+        Threading.Thread.Sleep(5)
 
         'リンギングカウントはSCPIコマンド設定のみができればOK
         'ノーマルモードと違い、取得できないパラメータは全て反映できるものとする
@@ -1636,7 +1632,7 @@ ALLINIT100:
         End If
 
         '接続完了
-        System.Threading.Thread.Sleep(&H5)
+        System.Threading.Thread.Sleep(5)
 
 
         For IntRlyIdx = 0 To UBound(StrRevD02correct)
@@ -1776,9 +1772,9 @@ S1skip:
             If (resStatus <> 0) Then GoTo ERR_EXIT
 
 
-            ' Splits the IDN reply at commas (&H2C). Field 1 becomes the product and field 3 the
+            ' Splits the IDN reply at commas. Field 1 becomes the product and field 3 the
             ' revision; fewer than four fields throws.
-            gtID = orgIDN.Split(Chr(&H2C))
+            gtID = orgIDN.Split(","c)
             myDLinf.strOldIDNres = orgIDN
             myDLinf.strProduct = gtID(1)
             ' CR and LF are removed only from the revision, because it is the field kept for
@@ -1969,7 +1965,6 @@ ERR_EXIT:
     End Sub
 
     Private Function countFileLine(ByRef fname As String) As Integer
-        Dim resStatus As Integer
         Dim FileName As String
         Dim FileInMemory As StreamReader
         Dim counter As Long
@@ -1988,9 +1983,8 @@ ERR_EXIT:
             counter += 1
         Loop Until Str = Nothing
 
-        resStatus = CInt(counter)
         FileInMemory.Dispose()
-        Return resStatus
+        Return CInt(counter)
     End Function
 
     Private Sub btnRecover_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRecover.Click
