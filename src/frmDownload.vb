@@ -384,7 +384,7 @@ CheckEnd:           '***********************************************************
             If (resStatus <> 0) Then
                 MsgBox(My.Resources.MSG_NO_USB, MsgBoxStyle.Exclamation)
                 resStatus = 1
-                GoTo resetEnd
+                GoTo ReadVersion_End
             End If
             System.Threading.Thread.Sleep(WAIT_USB_START)
             infDL.blnOnline = True
@@ -425,7 +425,7 @@ CheckEnd:           '***********************************************************
             MyUsb.USBclose(False, resID)
         End If
         '*******************************************************************************************
-resetEnd:
+ReadVersion_End:
 
         Return (resStatus)      '初期化失敗時エラー１
     End Function
@@ -480,10 +480,10 @@ resetEnd:
     ''' fields throws.
     ''' </summary>
     Private Function GetHashKeyFromIDNres(ByVal strIDN As String) As String
-        Dim wock() As String
-        wock = Split(strIDN, ",")
+        Dim idnFields() As String
+        idnFields = Split(strIDN, ",")
 
-        GetHashKeyFromIDNres = wock(1) & wock(2)
+        GetHashKeyFromIDNres = idnFields(1) & idnFields(2)
 
     End Function
 
@@ -503,7 +503,7 @@ resetEnd:
             If (resStatus <> 0) Then
                 MsgBox(My.Resources.MSG_NO_USB, MsgBoxStyle.Exclamation)
                 resStatus = 1
-                GoTo DL_ENd
+                GoTo DL_End
             End If
             System.Threading.Thread.Sleep(WAIT_USB_START)
             infDL.blnOnline = True
@@ -515,7 +515,7 @@ resetEnd:
                    "USB ID: " & infDL.intTargID, _
                    MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo DL_ENd
+            GoTo DL_End
         End If
 
         Threading.Thread.Sleep(5)
@@ -525,7 +525,7 @@ resetEnd:
         If (resStatus <> 0) Then
             MsgBox(My.Resources.MSG_DLMODE_ERR & vbCrLf & "ID Query", MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo DL_ENd
+            GoTo DL_End
         End If
 
         Threading.Thread.Sleep(5)
@@ -536,7 +536,7 @@ resetEnd:
         If (resStatus <> 0) Then
             MsgBox(My.Resources.MSG_DLMODE_ERR & vbCrLf & "IDN応答受信", MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo DL_ENd
+            GoTo DL_End
         End If
 
         '変更前機種名(ID1）とファームウェアバージョン(ID3)を取得
@@ -560,7 +560,7 @@ resetEnd:
         If (resStatus <> 0) Then
             MsgBox(My.Resources.MSG_DLMODE_ERR & vbCrLf & "DBGモード移行", MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo DL_ENd
+            GoTo DL_End
         End If
 
         Threading.Thread.Sleep(5)
@@ -571,7 +571,7 @@ resetEnd:
         If (resStatus <> 0) Then
             MsgBox(My.Resources.MSG_DLMODE_ERR & vbCrLf & "OPC", MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo DL_ENd
+            GoTo DL_End
         End If
 
         Threading.Thread.Sleep(5)
@@ -580,7 +580,7 @@ resetEnd:
         If (resStatus <> 0) Then
             MsgBox(My.Resources.MSG_DLMODE_ERR & vbCrLf & "OPC応答受信", MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo DL_ENd
+            GoTo DL_End
         End If
 
         Threading.Thread.Sleep(5)
@@ -592,11 +592,11 @@ resetEnd:
         If (resStatus <> 0) Then
             MsgBox(My.Resources.MSG_DLMODE_ERR & vbCrLf & "FUPコマンド", MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo DL_ENd
+            GoTo DL_End
         End If
 
         '*******************************************************************************************
-DL_ENd:
+DL_End:
         ' Every exit closes the handle and ends the whole USB session, so blnOnline is False on
         ' return and SendFile must start USB again.
         infDL.intResult = resStatus
@@ -763,7 +763,7 @@ SendFile_end:
             If (resStatus <> 0) Then
                 MsgBox(My.Resources.MSG_NO_USB, MsgBoxStyle.Exclamation)
                 resStatus = 1
-                GoTo Bhen_End
+                GoTo QueryIDN_End
             End If
             System.Threading.Thread.Sleep(WAIT_USB_START)
             infDL.blnOnline = True
@@ -775,7 +775,7 @@ SendFile_end:
                    "USB ID: " & infDL.intTargID, _
                    MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo Bhen_End
+            GoTo QueryIDN_End
         End If
 
         Threading.Thread.Sleep(5)
@@ -787,7 +787,7 @@ SendFile_end:
                    "  command : *IDN?", _
                    MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo Bhen_End
+            GoTo QueryIDN_End
         End If
 
         Threading.Thread.Sleep(5)
@@ -798,12 +798,12 @@ SendFile_end:
                    "  command : *IDN?", _
                    MsgBoxStyle.Exclamation)
             resStatus = 1
-            GoTo Bhen_End
+            GoTo QueryIDN_End
         End If
         strIDNres = strData
         resStatus = 0
 
-Bhen_End:
+QueryIDN_End:
         MyUsb.USBclose(False, resID)
         Return (resStatus)
     End Function
@@ -1939,7 +1939,7 @@ ERR_EXIT:
     ''' intDLtargID 1 is the ID SendFile opens for the transfer; intTargID is filled later by the
     ''' one-target scan.
     ''' </summary>
-    Private Sub FormDataXfer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDownload_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If LoadFilePath = "" Then
             LoadFilePath = My.Application.Info.DirectoryPath & "\Resources"
         End If
